@@ -59,7 +59,7 @@ Public Class Form1
                 Me.Invoke(改变状态, "正在下载服务器配置")
                 If Not System.IO.Directory.Exists(Application.StartupPath & "\update") Then System.IO.Directory.CreateDirectory(Application.StartupPath & "\update")
                 If System.IO.File.Exists(Application.StartupPath & "\update\fwq.wb") Then System.IO.File.Delete(Application.StartupPath & "\update\fwq.wb")
-                If Not 下载文件("https://update.example/grbsj.wb", Application.StartupPath & "\update\fwq.wb") Then
+                If Not 下载文件(My.Settings.升级服务器 & "grbsj.wb", Application.StartupPath & "\update\fwq.wb") Then
                     Me.Invoke(改变状态, "下载配置文件出错，可能网络不通或服务器暂停，请改日再试")
                     Exit Sub
                 Else
@@ -120,12 +120,12 @@ Public Class Form1
                 If shengji(5, i) = "1" Then
                     My.Computer.FileSystem.WriteAllText(Application.StartupPath & "\update\断点续传.wb", i, False)
                     If Mid(shengji(2, i), 1, 1) = "\" Then  '服务器根目录下的目录
-                        If Not 下载文件("https://update.example/0个人版发布/" & Mid(shengji(2, i), 2, Len(shengji(2, i)) - 2) & "/" & shengji(1, i), Application.StartupPath & "\update\" & i & ".wb") Then
+                        If Not 下载文件(My.Settings.升级服务器 & "0个人版发布/" & Mid(shengji(2, i), 2, Len(shengji(2, i)) - 2) & "/" & shengji(1, i), Application.StartupPath & "\update\" & i & ".wb") Then
                             Me.Invoke(改变状态, "下载" & shengji(1, i) & "出错。请联系客服service@update.example")
                             Exit Sub
                         End If
                     Else
-                        If Not 下载文件("https://update.example/0个人版发布/" & shengji(1, i), Application.StartupPath & "\update\" & i & ".wb") Then
+                        If Not 下载文件(My.Settings.升级服务器 & "0个人版发布/" & shengji(1, i), Application.StartupPath & "\update\" & i & ".wb") Then
                             Me.Invoke(改变状态, "下载" & shengji(1, i) & "出错。请联系客服service@update.example")
                             Exit Sub
                         End If
