@@ -10,7 +10,6 @@ Public Class Form1Tests
 
     Public Sub New()
         Dispose()
-        Directory.CreateDirectory(Path.Combine(服务器, "0个人版发布"))
         Dim 设置 = CType(GetType(Form1).Assembly.GetType("在线升级.My.MySettings").GetProperty("Default").GetValue(Nothing), System.Configuration.ApplicationSettingsBase)
         设置("升级服务器") = New Uri(服务器 & "/").AbsoluteUri
     End Sub
