@@ -106,7 +106,7 @@ Public Class Form1
                 Next
             End If
         Catch ex As Exception
-            Me.Invoke(改变状态, "连接服务器出错，可能网络不通或服务器异常。请择日再试。")
+            If Me.IsHandleCreated Then Me.Invoke(改变状态, "连接服务器出错，可能网络不通或服务器异常。请择日再试。")
             Exit Sub
         End Try
         下载文件()
@@ -135,7 +135,7 @@ Public Class Form1
             Next
             Me.Invoke(改变状态, "文件全部下载完毕")
         Catch ex As Exception
-            Me.Invoke(改变状态, "文件下载出错，可能服务器繁忙。")
+            If Me.IsHandleCreated Then Me.Invoke(改变状态, "文件下载出错，可能服务器繁忙。")
             Exit Sub
         End Try
         复制文件()
@@ -148,13 +148,15 @@ Public Class Form1
                     Me.Invoke(改变状态, "正在验证并复制" & shengji(1, i))
                     Me.Invoke(改变进度条, 0, i)
                     Dim leixing As String = Mid(shengji(2, i), 1, 1)
-                    '\abc    m\abc   其他带盘符的
+                    '\abc    mr\abc   其他带盘符的
                     If leixing = "\" Then
                         If Not System.IO.Directory.Exists(Application.StartupPath & shengji(2, i)) Then System.IO.Directory.CreateDirectory(Application.StartupPath & shengji(2, i))
                         System.IO.File.Copy(Application.StartupPath & "\update\" & i & ".wb", Application.StartupPath & shengji(2, i) & shengji(1, i), True)
                     ElseIf leixing = "m" Then
-                        System.IO.File.Copy(Application.StartupPath & "\update\" & i & ".wb", Application.StartupPath & "\" & shengji(1, i), True)
+                        If Not System.IO.Directory.Exists(Application.StartupPath & Mid(shengji(2, i), 3)) Then System.IO.Directory.CreateDirectory(Application.StartupPath & Mid(shengji(2, i), 3))
+                        System.IO.File.Copy(Application.StartupPath & "\update\" & i & ".wb", Application.StartupPath & Mid(shengji(2, i), 3) & "\" & shengji(1, i), True)
                     Else
+                        If Not System.IO.Directory.Exists(shengji(2, i)) Then System.IO.Directory.CreateDirectory(shengji(2, i))
                         System.IO.File.Copy(Application.StartupPath & "\update\" & i & ".wb", shengji(2, i) & shengji(1, i), True)
                     End If
                 End If
@@ -170,7 +172,7 @@ Public Class Form1
             Me.Invoke(改变进度条, 0, shengji.GetLength(1) - 1)
             Me.Invoke(改变状态, "升级完毕")
         Catch ex As Exception
-            Me.Invoke(改变状态, "覆盖文件出错，可能您的启明模考程序正在运行，请关闭后再运行本程序，或者关机再试。")
+            If Me.IsHandleCreated Then Me.Invoke(改变状态, "覆盖文件出错，可能您的启明模考程序正在运行，请关闭后再运行本程序，或者关机再试。")
         End Try
   
     End Sub

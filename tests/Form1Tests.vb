@@ -7,10 +7,10 @@ Public Class Form1Tests
     Private ReadOnly 升级目录 As String = Path.Combine(Application.StartupPath, "update")
     Private ReadOnly 服务器 As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private ReadOnly 窗体 As New List(Of Form1)
+    Private ReadOnly 设置 As System.Configuration.ApplicationSettingsBase = GetType(Form1).Assembly.GetType("在线升级.My.MySettings").GetProperty("Default").GetValue(Nothing)
 
     Public Sub New()
         Dispose()
-        Dim 设置 = CType(GetType(Form1).Assembly.GetType("在线升级.My.MySettings").GetProperty("Default").GetValue(Nothing), System.Configuration.ApplicationSettingsBase)
         设置("升级服务器") = New Uri(服务器 & "/").AbsoluteUri
     End Sub
 
@@ -52,12 +52,12 @@ Public Class Form1Tests
     <Fact>
     Public Sub 升级下载改变的文件并放到各自位置()
         Dim 绝对目录 = 服务器 & "-abs" & Path.DirectorySeparatorChar
-        Directory.CreateDirectory(绝对目录)
-        Dim 列表 = "2.01" & vbCrLf & "mr&a.txt&2" & vbCrLf & "\sub\&b.txt&2" & vbCrLf & 绝对目录 & "&c.txt&2" & vbCrLf & "mr&same.txt&1"
+        Dim 列表 = "2.01" & vbCrLf & "mr&a.txt&2" & vbCrLf & "mr\sub&d.txt&2" & vbCrLf & "\sub\&b.txt&2" & vbCrLf & 绝对目录 & "&c.txt&2" & vbCrLf & "mr&same.txt&1"
         放到服务器("grbsj.wb", 列表)
         放到服务器("0个人版发布/a.txt", "A")
         放到服务器("0个人版发布/sub/b.txt", "B")
         放到服务器("0个人版发布/c.txt", "C")
+        放到服务器("0个人版发布/d.txt", "D")
         放到升级目录("配置.wb", "1.00" & vbCrLf & "mr&same.txt&1" & vbCrLf & "mr&a.txt&1")
         Try
             Dim f = 运行("升级完毕")
@@ -66,6 +66,7 @@ Public Class Form1Tests
             Assert.Equal("A", File.ReadAllText(Path.Combine(程序目录, "a.txt")))
             Assert.Equal("B", File.ReadAllText(Path.Combine(程序目录, "sub", "b.txt")))
             Assert.Equal("C", File.ReadAllText(绝对目录 & "c.txt"))
+            Assert.Equal("D", File.ReadAllText(Path.Combine(程序目录, "sub", "d.txt")))
             Assert.False(File.Exists(Path.Combine(程序目录, "same.txt")))
             Assert.Equal(列表, File.ReadAllText(Path.Combine(升级目录, "配置.wb")))
             Assert.Equal({"配置.wb"}, Directory.GetFiles(升级目录).Select(Function(x) Path.GetFileName(x)))
@@ -104,6 +105,23 @@ Public Class Form1Tests
         放到服务器("grbsj.wb", "2.01" & vbCrLf & "mr&a.txt&2")
         运行("下载a.txt出错。请联系客服service@update.example")
         Assert.False(File.Exists(Path.Combine(程序目录, "a.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub 升级中关窗则停止而不崩溃()
+        Dim 监听 As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        监听.Start()
+        设置("升级服务器") = "http://127.0.0.1:" & CType(监听.LocalEndpoint, Net.IPEndPoint).Port & "/"
+        Dim f As New Form1
+        f.Show()
+        Dim 计时 = Diagnostics.Stopwatch.StartNew()
+        While Not 监听.Pending() AndAlso 计时.Elapsed.TotalSeconds < 30
+            Application.DoEvents()
+        End While
+        f.Close()
+        监听.Stop()
+        Dim 线程 = CType(GetType(Form1).GetField("升级线程", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), Threading.Thread)
+        Assert.True(线程.Join(30000))
     End Sub
 
     <Fact>
