@@ -33,7 +33,7 @@ Public Class Form1
                 zhuanma = zhuanma & Mid(wen, i, 1)
             Else
                 For r As Integer = 0 To abc.Length - 1
-                    zhuanma = zhuanma & "%" & Convert.ToString(abc(r), 16).ToString()
+                    zhuanma = zhuanma & "%" & Convert.ToString(abc(r), 16)
                 Next
             End If
         Next
@@ -113,7 +113,6 @@ Public Class Form1
     End Sub
     Public Sub 下载文件()
         Try
-            Dim jindu As Integer = 0
             Me.Invoke(改变进度条, shengji.GetLength(1) - 1, 0)
             For i = 升级续传 To shengji.GetLength(1) - 1
                 Me.Invoke(改变状态, "正在验证下载 " & shengji(1, i))
