@@ -15,11 +15,11 @@ Public Class Form1
     End Sub
     Public Sub 续传()
         Dim 上次运行记录 As String = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\update\断点续传.wb")
-        Dim 续传列数 = Split(上次运行记录, vbNewLine)
-        ReDim shengji(7, 续传列数.Length - 1)
+        Dim 续传行 = Split(上次运行记录, vbNewLine)
+        ReDim shengji(7, 续传行.Length - 1)
         Dim 分段() As String
-        For i = 1 To 续传列数.Length - 1
-            分段 = Split(续传列数(i), "&")
+        For i = 1 To 续传行.Length - 1
+            分段 = Split(续传行(i), "&")
             For j = 0 To 7
                 shengji(j, i) = 分段(j)
             Next
@@ -28,12 +28,12 @@ Public Class Form1
     Public Function 转码(ByVal wen As String) As String
         Dim zhuanma As String = ""
         For i As Integer = 1 To Len(wen)
-            Dim abc = System.Text.Encoding.UTF8.GetBytes(Mid(wen, i, 1))
-            If abc.Length = 1 Then
+            Dim 字节 = System.Text.Encoding.UTF8.GetBytes(Mid(wen, i, 1))
+            If 字节.Length = 1 Then
                 zhuanma = zhuanma & Mid(wen, i, 1)
             Else
-                For r As Integer = 0 To abc.Length - 1
-                    zhuanma = zhuanma & "%" & Convert.ToString(abc(r), 16)
+                For r As Integer = 0 To 字节.Length - 1
+                    zhuanma = zhuanma & "%" & Convert.ToString(字节(r), 16)
                 Next
             End If
         Next
@@ -68,13 +68,13 @@ Public Class Form1
 
             End If
 
-            Dim 上次运行记录 As String = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\update\fwq.wb")
-            Dim 续传列数 = Split(上次运行记录, vbNewLine)
-            ReDim shengji(7, 续传列数.Length - 1)
+            Dim 配置内容 As String = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\update\fwq.wb")
+            Dim 服务器配置行 = Split(配置内容, vbNewLine)
+            ReDim shengji(7, 服务器配置行.Length - 1)
             Dim 分段() As String
-            For i = 1 To 续传列数.Length - 1
-                If 续传列数(i) <> "" Then
-                    分段 = Split(续传列数(i), "&")
+            For i = 1 To 服务器配置行.Length - 1
+                If 服务器配置行(i) <> "" Then
+                    分段 = Split(服务器配置行(i), "&")
                     If 分段.Length <> 3 Then
                         Me.Invoke(改变状态, "抱歉，服务器数据已被破坏，已经停止升级，请改日再试。")
                         Exit Sub
@@ -88,8 +88,8 @@ Public Class Form1
             Me.Invoke(改变状态, "服务器数据分析完毕，正在对比本地文件")
 
             If System.IO.File.Exists(Application.StartupPath & "\update\配置.wb") Then
-                上次运行记录 = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\update\配置.wb")
-                Dim 本地版本配置 = Split(上次运行记录, vbNewLine)
+                配置内容 = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\update\配置.wb")
+                Dim 本地版本配置 = Split(配置内容, vbNewLine)
                 Dim 配置分解字符() As String
                 For i = 1 To shengji.GetLength(1) - 1
                     For j = 0 To 本地版本配置.Length - 1
@@ -178,8 +178,8 @@ Public Class Form1
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
-            Dim 上次运行记录 As String = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\update\配置.wb")
-            Me.Text = "您现有的版本：" & Mid(上次运行记录, 1, 4)
+            Dim 本地配置 As String = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\update\配置.wb")
+            Me.Text = "您现有的版本：" & Mid(本地配置, 1, 4)
         Catch ex As Exception
 
         End Try
